@@ -87,6 +87,8 @@ Public Class Form1
         Dim hwnd As Integer
         Dim lErgebnis As Integer
 
+        ' The placement calls fail unless Length holds the size of the structure.
+        i.Length = Len(i)
         GetWindowPlacement(Me.Handle, i)
 
         ' The target goes 10 pixels up and left of this form's restored position. For example, a
@@ -97,6 +99,8 @@ Public Class Form1
         If hwnd > 0 Then
 
             lErgebnis = GetWindowPlacement(hwnd, i)
+            ' If the read fails, i still holds this form's rectangle, so nothing is moved.
+            If lErgebnis = 0 Then Exit Sub
             ' Width and height come from the target's own restored rectangle, so its size is kept.
             ' For example, Left 100 and Right 500 give a width of 400.
             lBreite = i.rcNormalPosition.Right - i.rcNormalPosition.Left

@@ -121,18 +121,18 @@ int GetWindowTextLengthA(int hWnd) { return window_name(hWnd, NULL, 0); }
 
 int GetWindowTextA(int hWnd, char *lpString, int cch) { return window_name(hWnd, lpString, cch); }
 
-/* rcNormalPosition is the window's rectangle, border included, in root (screen) coordinates. */
+/* rcNormalPosition is the window's rectangle, border included, in root (screen) coordinates.
+ * Like user32, both placement calls fail unless Length is the size of the structure. */
 int GetWindowPlacement(int hWnd, WINDOWPLACEMENT *wp)
 {
     XWindowAttributes a;
     Window child;
     int x, y, ok, b;
     begin();
-    ok = XGetWindowAttributes(dpy, hWnd, &a)
+    ok = wp->Length == sizeof *wp && XGetWindowAttributes(dpy, hWnd, &a)
          && XTranslateCoordinates(dpy, hWnd, a.root, -a.border_width, -a.border_width, &x, &y, &child);
     if (ok) {
         b = 2 * a.border_width;
-        wp->Length = sizeof *wp;
         wp->rcNormalPosition = (RECT){ x, y, x + a.width + b, y + a.height + b };
     }
     end();
@@ -146,7 +146,7 @@ int SetWindowPlacement(int hWnd, WINDOWPLACEMENT *wp)
     Window root = 0, parent, child;
     int x, y;
     begin();
-    if (XGetWindowAttributes(dpy, hWnd, &a) && (parent = parent_of(hWnd, &root))
+    if (wp->Length == sizeof *wp && XGetWindowAttributes(dpy, hWnd, &a) && (parent = parent_of(hWnd, &root))
         && XTranslateCoordinates(dpy, parent, root, 0, 0, &x, &y, &child))
         XMoveResizeWindow(dpy, hWnd, r.Left - x, r.Top - y, r.Right - r.Left - 2 * a.border_width,
                           r.Bottom - r.Top - 2 * a.border_width);
