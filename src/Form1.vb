@@ -79,7 +79,7 @@ Public Class Form1
         ' If no node is selected, the read of the handle fails and is skipped, so hwnd stays 0 and
         ' nothing moves.
         On Error Resume Next
-        Dim i As WINDOWPLACEMENT
+        Dim wp As WINDOWPLACEMENT
         Dim lBreite As Integer
         Dim lHoehe As Integer
         Dim l As Integer
@@ -88,28 +88,28 @@ Public Class Form1
         Dim lErgebnis As Integer
 
         ' The placement calls fail unless Length holds the size of the structure.
-        i.Length = Len(i)
-        GetWindowPlacement(Me.Handle, i)
+        wp.Length = Len(wp)
+        GetWindowPlacement(Me.Handle, wp)
 
         ' The target goes 10 pixels up and left of this form's restored position. For example, a
         ' form at (200,150) gives (190,140).
-        l = i.rcNormalPosition.Left - 10
-        t = i.rcNormalPosition.Top - 10
+        l = wp.rcNormalPosition.Left - 10
+        t = wp.rcNormalPosition.Top - 10
         hwnd = tvw.SelectedNode.Name
         If hwnd > 0 Then
 
-            lErgebnis = GetWindowPlacement(hwnd, i)
-            ' If the read fails, i still holds this form's rectangle, so nothing is moved.
+            lErgebnis = GetWindowPlacement(hwnd, wp)
+            ' If the read fails, wp still holds this form's rectangle, so nothing is moved.
             If lErgebnis = 0 Then Exit Sub
             ' Width and height come from the target's own restored rectangle, so its size is kept.
             ' For example, Left 100 and Right 500 give a width of 400.
-            lBreite = i.rcNormalPosition.Right - i.rcNormalPosition.Left
-            lHoehe = i.rcNormalPosition.Bottom - i.rcNormalPosition.Top
-            i.rcNormalPosition.Left = l
-            i.rcNormalPosition.Top = t
-            i.rcNormalPosition.Right = l + lBreite
-            i.rcNormalPosition.Bottom = t + lHoehe
-            SetWindowPlacement(hwnd, i)
+            lBreite = wp.rcNormalPosition.Right - wp.rcNormalPosition.Left
+            lHoehe = wp.rcNormalPosition.Bottom - wp.rcNormalPosition.Top
+            wp.rcNormalPosition.Left = l
+            wp.rcNormalPosition.Top = t
+            wp.rcNormalPosition.Right = l + lBreite
+            wp.rcNormalPosition.Bottom = t + lHoehe
+            SetWindowPlacement(hwnd, wp)
         End If
 
     End Sub
